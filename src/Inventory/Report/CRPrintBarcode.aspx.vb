@@ -380,11 +380,11 @@ Public Class Inventory_Report_CRPrintBarcode
                             drg.Item("LotNumber") = ""
                         End If
                         If j = 1 Then
-                            If j = Qty AndAlso dt.Rows.Count = 1 Then
+                            If j = Qty AndAlso isOne = dt.Rows.Count Then
                                 dtReportDetails.Rows.Add(drg)
                             End If
                         Else
-                            If j = Qty Then
+                            If j = Qty AndAlso isOne = dt.Rows.Count Then
                                 dtReportDetails.Rows.Add(drg)
                             ElseIf IsSecond Then
                                 dtReportDetails.Rows.Add(drg)
