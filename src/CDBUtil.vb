@@ -1,10 +1,10 @@
-Imports System.Configuration
+Imports System.Web.Configuration
 Imports MySql.Data.MySqlClient
 
 Namespace POSMySQL.POSControl
     Public Class CDBUtil
         Public Function EstablishConnection() As MySqlConnection
-            Dim cnn As New MySqlConnection(ConfigurationManager.ConnectionStrings("POSMySQL").ConnectionString)
+            Dim cnn As New MySqlConnection(WebConfigurationManager.ConnectionStrings("POSMySQL").ConnectionString)
             cnn.Open()
             Return cnn
         End Function
