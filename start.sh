@@ -7,7 +7,8 @@ src=$PWD/src
 run=/tmp/crprintbarcode
 dotnet build src/App.vbproj -nologo -v q
 pkill -f "$run" || true
-sleep 1
+for i in $(seq 60); do pgrep -f "$run" > /dev/null || break; sleep 0.5; done
+rm -f "$run/mysqld.sock" "$run/mysqld.pid" "$run/nginx.pid"
 mkdir -p "$run"/cups/ppd "$run"/cups/spool "$run"/cups/cache "$run"/cups/state "$run"/cups/tmp
 
 if [ ! -d "$run/db" ]; then
@@ -15,7 +16,7 @@ if [ ! -d "$run/db" ]; then
 fi
 mariadbd --user=root --datadir="$run/db" --socket="$run/mysqld.sock" --pid-file="$run/mysqld.pid" \
   --bind-address=127.0.0.1 --port=13306 --skip-name-resolve > "$run/mysqld.log" 2>&1 &
-for i in $(seq 60); do [ -S "$run/mysqld.sock" ] && break; sleep 0.5; done
+for i in $(seq 60); do mariadb-admin --socket="$run/mysqld.sock" -uroot ping > /dev/null 2>&1 && break; sleep 0.5; done
 mariadb --socket="$run/mysqld.sock" -uroot -e "CREATE DATABASE IF NOT EXISTS inventory CHARACTER SET utf8mb4;
   CREATE USER IF NOT EXISTS 'inventory'@'127.0.0.1' IDENTIFIED BY 'inventory';
   GRANT ALL ON inventory.* TO 'inventory'@'127.0.0.1';"
