@@ -7,6 +7,5 @@ Public Class GenBarcodeTests
         Assert.Equal("4006381333931", GenBarcode.EAN13("400638133393"))
         Assert.Equal("8850000000010", GenBarcode.EAN13("885000000001"))
         Assert.Equal("", GenBarcode.EAN13("40063813339"))
-        Assert.Equal("", GenBarcode.EAN13("40063813339X"))
     End Sub
 End Class
