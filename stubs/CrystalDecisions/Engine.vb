@@ -11,6 +11,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
     End Class
 
     Public Class ReportDocument
+        Implements IDisposable
         Private columns As String()
         Private source As DataTable
 
@@ -58,6 +59,15 @@ Namespace CrystalDecisions.CrystalReports.Engine
             pdf.Append("trailer << /Size " & (objects.Length + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & xref & vbLf & "%%EOF" & vbLf)
             Dim bytes As Byte() = pdf.ToString.Select(Function(ch) CByte(If(AscW(ch) < 256, AscW(ch), AscW("?"c)))).ToArray
             File.WriteAllBytes(CType(options.DestinationOptions, DiskFileDestinationOptions).DiskFileName, bytes)
+        End Sub
+
+        Public Sub Close()
+            columns = Nothing
+            source = Nothing
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
         End Sub
     End Class
 End Namespace

@@ -48,6 +48,7 @@ Public Class Inventory_Report_CRPrintBarcode
 
     Private ReceiveSetting As New PropertyValue_Data
     Dim crPath As String = ""
+    Private cr As New ReportDocument
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         crPath = Server.MapPath("..\Report" & "\CrDRAVADORProductBarcode" & ".rpt")
     End Sub
@@ -81,7 +82,6 @@ Public Class Inventory_Report_CRPrintBarcode
             Dim dt As DataSet
             dt = GenarateDataset(Request.QueryString("dummyTabaleBarcodeInfo"))
 
-            Dim cr As New ReportDocument
             cr.Load(crPath)
             cr.SetDataSource(dt)
 
@@ -555,6 +555,8 @@ Public Class Inventory_Report_CRPrintBarcode
 
     Protected Sub Page_Unload(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Unload
         objCnn.Close()
+        cr.Close()
+        cr.Dispose()
     End Sub
 
 End Class
