@@ -116,10 +116,9 @@ Public Class Inventory_Report_CRPrintBarcode
 
             Response.ContentType = "Application/pdf"
             Dim filePath As String = file
-            Response.WriteFile(filePath)
-            Response.End()
-
+            Response.WriteFile(filePath, True)
             System.IO.File.Delete(file)
+            Response.End()
 
         Catch ex As Exception
             resultText.InnerText = ex.ToString
