@@ -102,7 +102,7 @@ Public Class Inventory_Report_CRPrintBarcode
             Dim exportOpts As New ExportOptions
             Dim diskOpts As New DiskFileDestinationOptions
             Dim formatOpts As New PdfRtfWordFormatOptions
-            file = path + "/PrintBarcode" + "_" + DateTime.Now.ToString("yyyyMMddHHmmss", InvC) + ".pdf"
+            file = path + "/PrintBarcode" + "_" + DateTime.Now.ToString("yyyyMMddHHmmss", InvC) + "_" + Guid.NewGuid.ToString("N") + ".pdf"
 
             diskOpts.DiskFileName = file
             exportOpts = cr.ExportOptions
