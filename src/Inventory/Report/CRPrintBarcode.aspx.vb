@@ -289,7 +289,7 @@ Public Class Inventory_Report_CRPrintBarcode
                         If Not IsDBNull(dt.Rows(i).Item("BarcodeProductType")) Then
                             drg.Item("BarcodeProductType") = dt.Rows(i).Item("BarcodeProductType")
                         Else
-                            drg.Item("BarcodeProductType") = ""
+                            drg.Item("BarcodeProductType") = DBNull.Value
                         End If
                         If Not IsDBNull(dt.Rows(i).Item("BarcodeProductTypeName")) Then
                             drg.Item("BarcodeProductTypeName") = dt.Rows(i).Item("BarcodeProductTypeName")
@@ -454,7 +454,7 @@ Public Class Inventory_Report_CRPrintBarcode
                         If Not IsDBNull(dt.Rows(i).Item("BarcodeProductType")) Then
                             drg.Item("BarcodeProductType_2") = dt.Rows(i).Item("BarcodeProductType")
                         Else
-                            drg.Item("BarcodeProductType_2") = ""
+                            drg.Item("BarcodeProductType_2") = DBNull.Value
                         End If
                         If Not IsDBNull(dt.Rows(i).Item("BarcodeProductTypeName")) Then
                             drg.Item("BarcodeProductTypeName_2") = dt.Rows(i).Item("BarcodeProductTypeName")
