@@ -30,7 +30,7 @@ Public Class PageTests
         Assert.StartsWith("%PDF", Fetch("?dummyTabaleBarcodeInfo=test_labels&LangID=1&StaffID=2", lines))
         Assert.Equal(2, lines.Length)
         Dim labelA As String = "PA Product A A2 4006381333931 1,234.50 Test Supplier Test Company"
-        Assert.Matches("^" & labelA & ".* LOT-A " & labelA, lines(0))
+        Assert.Matches("^" & labelA & ".* DOC-A LOT-A " & labelA & ".* DOC-A LOT-A$", lines(0))
         Assert.Matches("^" & labelA & ".* LOT-A PB Product B B2 8850000000010 99.00 ", lines(1))
         Assert.Equal(0, objDB.List("SHOW TABLES LIKE 'test_labels'", cnn).Rows.Count)
         cnn.Close()

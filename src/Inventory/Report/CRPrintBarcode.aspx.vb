@@ -527,7 +527,7 @@ Public Class Inventory_Report_CRPrintBarcode
                             drg.Item("BarcodeReferenceNumber_2") = ""
                         End If
                         If Not IsDBNull(dt.Rows(i).Item("DocumentNumber")) Then
-                            drg.Item("DocumentNumber_2") = ""
+                            drg.Item("DocumentNumber_2") = dt.Rows(i).Item("DocumentNumber")
                         Else
                             drg.Item("DocumentNumber_2") = ""
                         End If
