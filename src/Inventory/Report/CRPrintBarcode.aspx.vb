@@ -73,7 +73,6 @@ Public Class Inventory_Report_CRPrintBarcode
                                 "&StaffRoleID=" & staffRoleID & _
                                 "&InvenID=" & Request.QueryString("InvenID")
 
-            Dim react As String = ""
             Dim path As String = Server.MapPath("~/App_Data//Temp")
             If Not Directory.Exists(path) Then
                 Directory.CreateDirectory(path)
@@ -115,8 +114,7 @@ Public Class Inventory_Report_CRPrintBarcode
             cr.Export(exportOpts)
 
             Response.ContentType = "Application/pdf"
-            Dim filePath As String = file
-            Response.WriteFile(filePath, True)
+            Response.WriteFile(file, True)
             System.IO.File.Delete(file)
             Response.End()
 
