@@ -207,11 +207,11 @@ Public Class Inventory_Report_CRPrintBarcode
 
         Dim nextRow As Integer = 1
         Dim IsSecond As Boolean = False
-        Dim isOne As Integer = 0
+        Dim rowNumber As Integer = 0
 
         If dt.Rows.Count > 0 Then
             For i As Integer = 0 To dt.Rows.Count - 1
-                isOne = i + 1
+                rowNumber = i + 1
                 Dim Qty As Integer = 0
                 Qty = CInt(dt.Rows(i).Item("qty"))
                 For j As Integer = 1 To Qty
@@ -377,11 +377,11 @@ Public Class Inventory_Report_CRPrintBarcode
                             drg.Item("LotNumber") = ""
                         End If
                         If j = 1 Then
-                            If j = Qty AndAlso isOne = dt.Rows.Count Then
+                            If j = Qty AndAlso rowNumber = dt.Rows.Count Then
                                 dtReportDetails.Rows.Add(drg)
                             End If
                         Else
-                            If j = Qty AndAlso isOne = dt.Rows.Count Then
+                            If j = Qty AndAlso rowNumber = dt.Rows.Count Then
                                 dtReportDetails.Rows.Add(drg)
                             ElseIf IsSecond Then
                                 dtReportDetails.Rows.Add(drg)
