@@ -78,11 +78,11 @@ Public Class Inventory_Report_CRPrintBarcode
                 Directory.CreateDirectory(path)
             End If
 
-            Dim dt As DataSet
-            dt = GenarateDataset(Request.QueryString("dummyTabaleBarcodeInfo"))
+            Dim ds As DataSet
+            ds = GenarateDataset(Request.QueryString("dummyTabaleBarcodeInfo"))
 
             cr.Load(crPath)
-            cr.SetDataSource(dt)
+            cr.SetDataSource(ds)
 
             Dim file As String
             Dim printerPS As New PrintDocument
